@@ -13,7 +13,7 @@ Module ModMenu
     Public Const GC_SHUTDOWN = "SHUTDOWN"
     Public Const GC_REBOOT = "REBOOT"
 
-    Private Const C_DBLQuot = """"
+    Public Const C_DBLQuot = """"
 
     Private Const C_REMOTE_TITLE = "リモートジョブメニュー"
 

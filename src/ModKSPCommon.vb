@@ -9,7 +9,7 @@ Module ModKSPCommon
     '    備考   :
     '*************************************************************************************
     Public Function KSPMyAppDir() As String
-        Return Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory).TrimEnd(Path.DirectorySeparatorChar)
+        Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
     End Function
 
     '*************************************************************************************

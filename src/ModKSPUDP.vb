@@ -38,7 +38,6 @@ Module ModKSPUDP
     '    備考   : 受信データは DoJobMenu_ByRemoteUDP, DoJobMenu_ByRemoteUDP2 へ渡す
     '*************************************************************************************
     Public Sub KSPUDP_RecvAsync()
-        Loc_UDPLastRecv = ""
         Loc_UDPRecv = New UdpClient(New IPEndPoint(IPAddress.Any, KSD_UDPRecvPort))
         Loc_UDPRecv.BeginReceive(AddressOf KSPUDP_RecvCallback, Loc_UDPRecv)
     End Sub

@@ -3,7 +3,7 @@ Module ModKSPUDP
     'UDP 受信ポート (送信先ポートも同じ)
     Public KSD_UDPRecvPort As Integer
     'リモートコマンドのブロードキャストアドレス
-    Public KSD_UDPBroadcastAdr As String = "255.255.255.255"
+    Public KSD_UDPBroadcastAdr As String
 
     Private Loc_UDPSeqNo As Integer = 0
     Private Loc_UDPRecv As UdpClient

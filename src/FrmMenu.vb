@@ -69,7 +69,7 @@ Public Class FrmMenu
     Private Sub DoDispTitle()
         ' The title is rebuilt from scratch and not appended to, so the repeated calls from
         ' chkRemote_CheckedChanged still leave a single port suffix.
-        Me.Text = "MENU Ver.1.0.0"
+        Me.Text = C_Me & " Ver." & GC_VerNo
         Me.Text = Me.Text & " (UDP-Port:" & KSD_UDPRecvPort.ToString & ")"
     End Sub
 
@@ -225,7 +225,7 @@ Public Class FrmMenu
         btnShutdown.Enabled = False
         ' Code 99 sits outside the 1 to 10 slot range and selects shutdown rather than a menu
         ' slot. The button is re-enabled only after DoJobMenu returns.
-        Call DoJobMenu(99, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(GC_CMD_Shutdown, chkRemote.Checked, Me.Text)
         btnShutdown.Enabled = True
         Return
     End Sub
@@ -240,7 +240,7 @@ Public Class FrmMenu
         btnReboot.Enabled = False
         ' Code 98 sits outside the slot range and selects reboot. It follows the same
         ' disable-then-enable pattern as shutdown.
-        Call DoJobMenu(98, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(GC_CMD_Reboot, chkRemote.Checked, Me.Text)
         btnReboot.Enabled = True
         Return
     End Sub

@@ -3,7 +3,7 @@ Module ModMenu
     Public G_MyPath As String
     Public G_Debug As Integer = 0
 
-    Public G_MaxLine_Listbox As Integer = 1000
+    Public G_MaxLine_Listbox As Integer = GC_MAXLINE_LISTBOX
     Public G_WinMaximizeFlag As Integer = 0
 
     Public Const GC_MAXLINE_LISTBOX = 1000

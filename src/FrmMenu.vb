@@ -80,12 +80,9 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob01_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob01.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 1
         ' Each job handler passes its slot number, the remote-mode state at the moment of the
         ' click, and the window title.
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(1, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -96,10 +93,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob02_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob02.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 2
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(2, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -110,10 +104,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob03_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob03.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 3
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(3, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -124,10 +115,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob04_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob04.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 4
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(4, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -138,10 +126,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob05_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob05.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 5
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(5, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -152,10 +137,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob06_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob06.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 6
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(6, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -166,10 +148,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob07_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob07.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 7
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(7, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -180,10 +159,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob08_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob08.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 8
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(8, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -194,10 +170,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob09_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob09.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 9
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(9, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
@@ -208,10 +181,7 @@ Public Class FrmMenu
     '    備考   :
     '*************************************************************************************
     Private Sub btnMenuJob10_Click(sender As System.Object, e As System.EventArgs) Handles btnMenuJob10.Click
-        Dim intIdxCnt As Integer
-
-        intIdxCnt = 10
-        Call DoJobMenu(intIdxCnt, chkRemote.Checked, Me.Text)
+        Call DoJobMenu(10, chkRemote.Checked, Me.Text)
         Return
     End Sub
 
